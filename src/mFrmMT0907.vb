@@ -335,6 +335,7 @@ Public Class mFrmMT0907
         gintIni会社 = gobjCommDB.Xml初期設定.Xml会社         'システム会社
         gintIni店舗 = gobjCommDB.Xml初期設定.Xml店舗         'システム店舗
         gstrIni名称 = gobjCommDB.Xml初期設定.Xml名称         '店舗名称
+        gstrName = gstrIni名称                              'ヘッダー店舗名称
         gintIni端末 = gobjCommDB.Xml初期設定.Xml端末         'システム端末
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者              'システム担当者
@@ -455,6 +456,7 @@ Public Class mFrmMT0907
 
             ReDim .gudtラジオボックス項目Data(gudtラジオボックス項目Data.Length)
             .gudtラジオボックス項目Data = gudtラジオボックス項目Data
+            Call subCommand_処理()
 
             ReDim .gudt項目Data(gudt項目Data.Length)
             .gudt項目Data = gudt項目Data
@@ -1887,8 +1889,8 @@ Public Class mFrmMT0907
         Dim intTENPO_E As Integer
 
         intTENPO_S = CInt(gFrmプリント範囲.txt店舗From.Text)
-        ' A disabled From box means a single store.
-        If gFrmプリント範囲.txt店舗From.Enabled = False Then
+        ' With the To box hidden, the range is the single From store.
+        If gFrmプリント範囲.txt店舗To.Visible = False Then
             intTENPO_E = CInt(gFrmプリント範囲.txt店舗From.Text)
         Else
             intTENPO_E = CInt(gFrmプリント範囲.txt店舗To.Text)
@@ -2006,7 +2008,7 @@ Public Class mFrmMT0907
         Dim strSQL As String
 
         intTENPO_S = CInt(gFrmプリント範囲.txt店舗From.Text)
-        If gFrmプリント範囲.txt店舗From.Enabled = False Then
+        If gFrmプリント範囲.txt店舗To.Visible = False Then
             intTENPO_E = CInt(gFrmプリント範囲.txt店舗From.Text)
         Else
             intTENPO_E = CInt(gFrmプリント範囲.txt店舗To.Text)
@@ -2053,7 +2055,7 @@ Public Class mFrmMT0907
 
         intTENPO_S = CInt(gFrmプリント範囲.txt店舗From.Text)
 
-        If gFrmプリント範囲.txt店舗From.Enabled = False Then
+        If gFrmプリント範囲.txt店舗To.Visible = False Then
             intTENPO_E = CInt(gFrmプリント範囲.txt店舗From.Text)
         Else
             intTENPO_E = CInt(gFrmプリント範囲.txt店舗To.Text)
