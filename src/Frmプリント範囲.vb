@@ -125,7 +125,8 @@ Namespace Global.Frmプリント範囲
         Private mtxtTo(16) As NnsTextBox.NnsTextBox
         'グループ 1-2 チェック、3-5 ラジオ　(グループ, 選択肢)
         Private mbtnBox(5, 6) As ButtonBase
-        Private mstrTxtIn As String
+        '入力開始時のテキスト　(テキスト番号)
+        Private mstrTxtIn(28) As String
 
         Public ReadOnly Property chk1_1() As CheckBox
             Get
@@ -174,12 +175,18 @@ Namespace Global.Frmプリント範囲
         End Sub
 
         ''' <summary>
-        ''' Closing this form ends the program (the caller closes itself after it). Under Mono the quit
-        ''' message of the caller's form, closed while this dialog runs, ends this dialog's loop instead,
-        ''' so the program's own loop is told again here.
+        ''' Closing this form ends the program: the caller closes itself after it. Under Mono the quit
+        ''' message of the caller's form, closed while this dialog runs, ends this dialog's loop instead
+        ''' and the program's own loop waits on; so once no form is left open the program ends here.
         ''' </summary>
         Private Sub Frmプリント範囲_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-            Application.ExitThread()
+            AddHandler Application.Idle, AddressOf subApplication_Idle
+        End Sub
+
+        Private Sub subApplication_Idle(ByVal sender As Object, ByVal e As System.EventArgs)
+            If Application.OpenForms.Count = 0 Then
+                End
+            End If
         End Sub
 
         Private Sub sub項目Txt_Set(ByVal txtBox As NnsTextBox.NnsTextBox, ByVal intNo As Integer, ByVal intPosX As Integer, ByVal blnVisible As Boolean)
@@ -245,8 +252,10 @@ Namespace Global.Frmプリント範囲
             For IntI = 1 To 14
                 If mtxtFrom(IntI) IsNot Nothing Then
                     mtxtFrom(IntI).Text = gudt項目Data(IntI).mlngInitFrom
+                    mstrTxtIn(IntI * 2 - 1) = mtxtFrom(IntI).Text
                     If mtxtTo(IntI) IsNot Nothing Then
                         mtxtTo(IntI).Text = gudt項目Data(IntI).mlngInitTo
+                        mstrTxtIn(IntI * 2) = mtxtTo(IntI).Text
                     End If
                 End If
             Next
@@ -275,15 +284,15 @@ Namespace Global.Frmプリント範囲
         '*
         '******************************************************************************
         Private Sub txt_Enter(ByVal sender As Object, ByVal e As System.EventArgs)
-            mstrTxtIn = sender.Text
+            mstrTxtIn(sender.Tag) = sender.Text
             CntFP.mcntFPstrMsg = gudt項目Data((CInt(sender.Tag) + 1) \ 2).mstrMemo1
             CntFP.cntsubFP_Disp(5)
             RaiseEvent Frmプリント範囲_TxtIn(CInt(sender.Tag))
         End Sub
 
         Private Sub txt_Leave(ByVal sender As Object, ByVal e As System.EventArgs)
-            If sender.Text <> mstrTxtIn AndAlso fncTxt_Check(sender) Then
-                mstrTxtIn = sender.Text
+            If sender.Text <> mstrTxtIn(sender.Tag) AndAlso fncTxt_Check(sender) Then
+                mstrTxtIn(sender.Tag) = sender.Text
                 RaiseEvent Frmプリント範囲_Txtchg(CInt(sender.Tag))
             End If
         End Sub
@@ -302,7 +311,8 @@ Namespace Global.Frmプリント範囲
             If mblnERR_On Then
                 CntFP.mcntFPstrMsg = gudt項目Data((CInt(txtBox.Tag) + 1) \ 2).mstrMemo1
                 CntFP.cntsubFP_Disp(5)
-                txtBox.Focus()
+                '離れる途中のフォーカス移動が済んでから戻す
+                Me.BeginInvoke(New MethodInvoker(Sub() txtBox.Focus()))
             End If
             Return Not mblnERR_On
         End Function

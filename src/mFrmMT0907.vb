@@ -669,7 +669,7 @@ Public Class mFrmMT0907
                     End If
                 End With
                 srXml_Read.Close()
-                Me.Close()
+                End
             End Try
         Else
             ' With no file, defaults are written first and then converted, so the file exists on
