@@ -120,9 +120,8 @@ Namespace Global.Frmプリント範囲
         Private Const C_F実行 As Integer = 12
         Private Const C_F担当 As Integer = 13
 
-        '項目ごとのテキスト、ラベル　(項目番号)
-        Private mtxtFrom(16) As NnsTextBox.NnsTextBox
-        Private mtxtTo(16) As NnsTextBox.NnsTextBox
+        'テキスト　(テキスト番号: 項目 i の From が 2i-1、To が 2i)
+        Private mtxtBox(28) As NnsTextBox.NnsTextBox
         'グループ 1-2 チェック、3-5 ラジオ　(グループ, 選択肢)
         Private mbtnBox(5, 6) As ButtonBase
         '入力開始時のテキスト　(テキスト番号)
@@ -143,22 +142,22 @@ Namespace Global.Frmプリント範囲
             Dim lblName() As Label = {Nothing, lbl店舗, Nothing, lbl日付, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, lbl得意先, _
                                       Nothing, Nothing, Nothing, lblレポート}
 
-            mtxtFrom(1) = txt店舗From : mtxtTo(1) = txt店舗To
-            mtxtFrom(3) = txt日付From
-            mtxtFrom(10) = txt得意先From : mtxtTo(10) = txt得意先To
-            mtxtFrom(14) = txtレポートFrom
+            mtxtBox(1) = txt店舗From : mtxtBox(2) = txt店舗To
+            mtxtBox(5) = txt日付From
+            mtxtBox(19) = txt得意先From : mtxtBox(20) = txt得意先To
+            mtxtBox(27) = txtレポートFrom
 
             glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者
 
             For IntI = 1 To 14
-                If mtxtFrom(IntI) IsNot Nothing Then
+                If mtxtBox(IntI * 2 - 1) IsNot Nothing Then
                     With gudt項目Data(IntI)
                         lblName(IntI).Text = .mstrName
                         lblName(IntI).Location = New Point(.mintPosX - lblName(IntI).Width - 4, .mintPosY + 3)
                         lblName(IntI).Visible = (.mintFlag = 1)
-                        sub項目Txt_Set(mtxtFrom(IntI), IntI * 2 - 1, .mintPosX, .mintFlag = 1)
-                        If mtxtTo(IntI) IsNot Nothing Then
-                            sub項目Txt_Set(mtxtTo(IntI), IntI * 2, mtxtFrom(IntI).Right + 24, .mintFlag = 1 And .mintToTxtFlag = 1)
+                        sub項目Txt_Set(mtxtBox(IntI * 2 - 1), IntI * 2 - 1, .mintPosX, .mintFlag = 1)
+                        If mtxtBox(IntI * 2) IsNot Nothing Then
+                            sub項目Txt_Set(mtxtBox(IntI * 2), IntI * 2, mtxtBox(IntI * 2 - 1).Right + 24, .mintFlag = 1 And .mintToTxtFlag = 1)
                         End If
                     End With
                 End If
@@ -249,14 +248,12 @@ Namespace Global.Frmプリント範囲
             Dim IntI As Integer
             Dim intN As Integer
 
-            For IntI = 1 To 14
-                If mtxtFrom(IntI) IsNot Nothing Then
-                    mtxtFrom(IntI).Text = gudt項目Data(IntI).mlngInitFrom
-                    mstrTxtIn(IntI * 2 - 1) = mtxtFrom(IntI).Text
-                    If mtxtTo(IntI) IsNot Nothing Then
-                        mtxtTo(IntI).Text = gudt項目Data(IntI).mlngInitTo
-                        mstrTxtIn(IntI * 2) = mtxtTo(IntI).Text
-                    End If
+            For IntI = 1 To 28
+                If mtxtBox(IntI) IsNot Nothing Then
+                    With gudt項目Data((IntI + 1) \ 2)
+                        mtxtBox(IntI).Text = If(IntI Mod 2 = 1, .mlngInitFrom, .mlngInitTo)
+                    End With
+                    mstrTxtIn(IntI) = mtxtBox(IntI).Text
                 End If
             Next
             For IntI = 1 To 5
@@ -269,12 +266,9 @@ Namespace Global.Frmプリント範囲
                 Next
             Next
             mblnERR_On = False
-            For IntI = 1 To 14
-                If mtxtFrom(IntI) IsNot Nothing AndAlso mtxtFrom(IntI).Visible Then
-                    RaiseEvent Frmプリント範囲_Txtchg(IntI * 2 - 1)
-                End If
-                If mtxtTo(IntI) IsNot Nothing AndAlso mtxtTo(IntI).Visible Then
-                    RaiseEvent Frmプリント範囲_Txtchg(IntI * 2)
+            For IntI = 1 To 28
+                If mtxtBox(IntI) IsNot Nothing AndAlso mtxtBox(IntI).Visible Then
+                    RaiseEvent Frmプリント範囲_Txtchg(IntI)
                 End If
             Next
         End Sub
@@ -375,11 +369,8 @@ Namespace Global.Frmプリント範囲
                         If TypeOf Me.ActiveControl Is NnsTextBox.NnsTextBox Then
                             txt_Leave(Me.ActiveControl, EventArgs.Empty)
                         End If
-                        For IntI = 1 To 14
-                            If mtxtFrom(IntI) IsNot Nothing AndAlso mtxtFrom(IntI).Visible AndAlso fncTxt_Check(mtxtFrom(IntI)) = False Then
-                                Exit Sub
-                            End If
-                            If mtxtTo(IntI) IsNot Nothing AndAlso mtxtTo(IntI).Visible AndAlso fncTxt_Check(mtxtTo(IntI)) = False Then
+                        For IntI = 1 To 28
+                            If mtxtBox(IntI) IsNot Nothing AndAlso mtxtBox(IntI).Visible AndAlso fncTxt_Check(mtxtBox(IntI)) = False Then
                                 Exit Sub
                             End If
                         Next
