@@ -2,8 +2,8 @@ Option Strict Off
 Option Explicit On
 
 ''' <summary>
-''' Receivable rows URTZT. Every statement runs in mtrnOracle, the transaction the main form begins;
-''' a statement that fails rolls it back and returns False.
+''' Receivable rows URTZT. Every statement runs in mtrnOracle, the transaction the main form begins
+''' and ends; a statement that fails returns False.
 ''' </summary>
 Public Class clsURTZ
     Inherits clsCommDB
@@ -84,7 +84,6 @@ Public Class clsURTZ
             cmd.ExecuteNonQuery()
             fncSQL_EXEC = True
         Catch ex As Exception
-            mtrnOracle.Rollback()
             fncSQL_EXEC = False
         Finally
             cmd.Dispose()

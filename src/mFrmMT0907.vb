@@ -1465,7 +1465,7 @@ Public Class mFrmMT0907
                             'データー抽出
                             sub問合せ実行処理()
 
-                            ' Above zero only if the last query run succeeded; otherwise message
+                            ' Above zero only if every query run succeeded; otherwise message
                             ' 15 is shown instead of the grid.
                             If mdecRec_Cnt > 0 Then
                                 '売掛繰越実行 
@@ -1952,21 +1952,27 @@ Public Class mFrmMT0907
 
             gintMyGyo = 0
 
-            For intI = 0 To gKYAKU_Max
+            ' A step that fails or throws leaves the transaction uncommitted; disposing it rolls it back.
+            Try
+                For intI = 0 To gKYAKU_Max
 
-                .CntFP.mcntFPintPbar(1) = intI + 1                   'プログレスバーの位置をずらす
-                .CntFP.cntsubFP_Disp(6)
+                    .CntFP.mcntFPintPbar(1) = intI + 1                   'プログレスバーの位置をずらす
+                    .CntFP.cntsubFP_Disp(6)
 
-                ' Per customer the order is fixed. First remove data from the closing date on,
-                ' then write the other-store records, then the own-store record.
-                lngKYAKU = gKYAKU_Item(intI).lngKYAKU
+                    ' Per customer the order is fixed. First remove data from the closing date on,
+                    ' then write the other-store records, then the own-store record.
+                    lngKYAKU = gKYAKU_Item(intI).lngKYAKU
 
-                '売掛更新以後データ削除
-                If Fnc売掛更新以後データ削除(lngKYAKU) = True Then
-                    If Fnc店舗０繰越(intI, lngKYAKU) = True Then
-                        If Fnc自店繰越(lngKYAKU) = True Then
+                    '売掛更新以後データ削除
+                    If Fnc売掛更新以後データ削除(lngKYAKU) = True Then
+                        If Fnc店舗０繰越(intI, lngKYAKU) = True Then
+                            If Fnc自店繰越(lngKYAKU) = True Then
+                            Else
+
+                                Fnc売掛繰越_実行 = False
+                                Exit For
+                            End If
                         Else
-
                             Fnc売掛繰越_実行 = False
                             Exit For
                         End If
@@ -1974,17 +1980,18 @@ Public Class mFrmMT0907
                         Fnc売掛繰越_実行 = False
                         Exit For
                     End If
-                Else
-                    Fnc売掛繰越_実行 = False
-                    Exit For
+
+                Next
+
+                ' Nothing is committed if any step failed.
+                If Fnc売掛繰越_実行 = True Then
+                    gobjURTZ.mtrnOracle.Commit()
                 End If
-
-            Next
-
-            ' Nothing is committed if any step failed.
-            If Fnc売掛繰越_実行 = True Then
-                gobjURTZ.mtrnOracle.Commit()
-            End If
+            Catch ex As Exception
+                Fnc売掛繰越_実行 = False
+            Finally
+                gobjURTZ.mtrnOracle.Dispose()
+            End Try
             .CntFP.mcntFPstrMsg = ""
             .CntFP.cntsubFP_Disp(C_F印刷)
             .CntFP.mcntFPintPbar(0) = 0
@@ -2359,10 +2366,14 @@ Public Class mFrmMT0907
                 .CntFP.cntsubFP_Disp(6)
 
                 ' Order matters. The opening-balance pass resets ZAN, so it has to come before the
-                ' two slip passes.
+                ' two slip passes. A failed pass sets mdecRec_Cnt 0 and ends the extraction, so no
+                ' later pass sets it back to 1.
                 Call sub前残高取得(I)
+                If mdecRec_Cnt = 0 Then Exit For
                 Call sub伝票前日まで取得(I)
+                If mdecRec_Cnt = 0 Then Exit For
                 Call sub伝票当日取得(I)
+                If mdecRec_Cnt = 0 Then Exit For
             Next
 
             '並び替え-------------------
@@ -2390,7 +2401,7 @@ Public Class mFrmMT0907
 
             '------------------------------------------------
             If mdecRec_Cnt = 0 Then '
-                ' Reached only when the last query run failed; focus then returns to the store or
+                ' Reached only when a query run failed; focus then returns to the store or
                 ' date field.
                 With gobjCommDB
                     If .FncGET_MSG(15, 15) = True Then
@@ -2683,7 +2694,7 @@ Public Class mFrmMT0907
     '******************************************************************************
     Private Sub subErr_Syori()
         MsgBox("エラーが発生しましたので、処理を中止してください。", MsgBoxStyle.OkOnly)
-        ' Zero keeps the review grid closed unless a later query sets the flag to 1 again.
+        ' Zero ends the extraction and keeps the review grid closed.
         mdecRec_Cnt = 0
         With gFrmプリント範囲
             .CntFP.mcntFPintPbar(1) = 0

@@ -13,7 +13,7 @@ Module Program
 
     Private Const C_DB As String = "Host=localhost;Port=5432;Database=mt0907_test;Username=mt0907;Password=mt0907"
     Private ReadOnly mstrTests() As String = {"起動と終了", "設定ファイルなし", "データベース接続不可", "画面定義破損", _
-        "対象締日と入力チェック", "得意先指定", "中止", "担当者", "抽出と戻る", "抽出できない条件", "売掛繰越", _
+        "対象締日と入力チェック", "得意先指定", "中止", "担当者", "抽出と戻る", "抽出できない条件", "抽出中のエラー", "売掛繰越", _
         "問合せの日付規則", "削除規則", "失敗時のロールバック", "設定", "設定_次回起動", "コマンド引数 3"}
     Private Shift_JIS As System.Text.Encoding = System.Text.Encoding.GetEncoding("Shift_JIS")
     Private mstrINI As String = Path.Combine(Application.StartupPath, "INI")
@@ -364,6 +364,28 @@ Module Program
                Function() fncKey(frm.CntFP, 1))
     End Sub
 
+    ''' <summary>
+    ''' The second query pass of the first customer fails as on a lost connection; the later passes
+    ''' succeed, but the extraction stops and the grid stays closed.
+    ''' </summary>
+    Private Sub 抽出中のエラー()
+        Dim intPass As Integer
+        Dim cnnMate As NpgsqlConnection = Nothing
+        sub売掛Data()
+        AddHandler gFrm買掛売掛明細.VisibleChanged, Sub()
+                                                  If Not gFrm買掛売掛明細.Visible Then Exit Sub
+                                                  intPass += 1
+                                                  If intPass = 1 Then cnnMate = gFrm買掛売掛明細.gcnnMate
+                                                  gFrm買掛売掛明細.gcnnMate = If(intPass = 1, New NpgsqlConnection(C_DB.Replace("Port=5432", "Port=1")), cnnMate)
+                                              End Sub
+        subRun(Nothing, AddressOf fncReady, _
+               Function() fncTxt(frm.txtレポートFrom, "15"), _
+               Function() fncKey(frm.CntFP, 12), _
+               Function() fncMsgBox("エラーが発生しましたので、処理を中止してください。"), _
+               Function() gFrm売掛繰越.Visible OrElse fncMsgBox("該当データがありません"), _
+               Function() fncCheck(Not gFrm売掛繰越.Visible, "grid shown after a failed query") AndAlso fncKey(frm.CntFP, 1))
+    End Sub
+
     Private Sub 売掛繰越()
         sub売掛Data()
         subURTZT(2, 1001, mintYM00 + 20, 100, 999)
@@ -453,26 +475,23 @@ Module Program
         fncCheck(fncSQL("SELECT STRING_AGG(DATA1::integer::text, ',' ORDER BY DATA1) FROM URTZT") = "1,4,5,6", "rows left")
     End Sub
 
+    ''' <summary>
+    ''' The zero row of 1002 in store 2 is refused: the carry fails, 1001's rows are not kept, and the
+    ''' next carry on the same connection succeeds.
+    ''' </summary>
     Private Sub 失敗時のロールバック()
-        Using cnn As New NpgsqlConnection(C_DB)
-            cnn.Open()
-            With gobjURTZ
-                .mcnnMate = cnn
-                .mintKaisya = 1
-                .mtrnOracle = cnn.BeginTransaction()
-                .subURTZT_Work_clear(1)
-                .mudtKey.intTENPO = 1
-                .mudtKey.lngKYAKU = 1001
-                .mudtT(1).intDKUBN = 100
-                .mstrPGMID = "MT0907"
-                fncCheck(.Fnc売掛繰越(1), "first insert failed")
-                .mstrPGMID = "MT0907-TOO-LONG"
-                fncCheck(Not .Fnc売掛繰越(1), "failing insert returned True")
-                .mtrnOracle = cnn.BeginTransaction()
-                .mtrnOracle.Commit()
-            End With
-        End Using
-        fncCheck(fncSQL("SELECT COUNT(*) FROM URTZT") = 0, "nothing committed")
+        sub売掛Data()
+        subSQL("ALTER TABLE URTZT ADD CONSTRAINT URTZT_TEST CHECK (KYAKU <> 1002 OR TENPO <> 2)")
+        subRun(Nothing, AddressOf fncReady, _
+               Function() fncTxt(frm.txtレポートFrom, "15"), _
+               Function() fncKey(frm.CntFP, 12), _
+               Function() gFrm売掛繰越.Visible AndAlso fncKey(gFrm売掛繰越.CntFP, 12), _
+               Function() fncMsgBox("売掛繰越は失敗しました。"), _
+               Function() fncCheck(fncSQL("SELECT COUNT(*) FROM URTZT") = 9, "nothing committed: " & fncSQL("SELECT STRING_AGG(TENPO || ':' || KYAKU, ' ') FROM URTZT WHERE DKUBN = 100")), _
+               Function() fncSQL("ALTER TABLE URTZT DROP CONSTRAINT URTZT_TEST") Is Nothing AndAlso fncKey(frm.CntFP, 12), _
+               Function() gFrm売掛繰越.Visible AndAlso fncKey(gFrm売掛繰越.CntFP, 12), _
+               Function() fncMsgBox("売掛繰越は正常終了しました。"), _
+               Function() Not gFrm売掛繰越.Visible AndAlso fncKey(frm.CntFP, 1))
     End Sub
 
     '******************************************************************************
