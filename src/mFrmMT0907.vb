@@ -127,11 +127,6 @@ Public Class mFrmMT0907
 
     '-- 項目位置                                                    '---------------
     Private Const C_店舗F As Integer = 1                          '店舗
-    ''' <summary>
-    ''' These F values and the T values below are also used as bare numbers. They are field indexes
-    ''' 19 to 30 in the definition parsers and message numbers for FncGET_MSG. Changing one moves
-    ''' both the parsed column and the message shown.
-    ''' </summary>
     Private Const C_年月F As Integer = 3                          '年月
     Private Const C_日付F As Integer = 5                          '日付
     Private Const C_大分F As Integer = 7                          '大分類
@@ -145,10 +140,6 @@ Public Class mFrmMT0907
     Private Const C_クラスF As Integer = 23                         'クラス
     Private Const C_委託F As Integer = 25                         '委託
     Private Const C_レポートF As Integer = 27                         '対象締日
-    ''' <summary>
-    ''' Also the exclusive upper bound 29 for a closing day in gFrmプリント範囲_TxtChg, so valid days are
-    ''' 1 to 28 plus 99.
-    ''' </summary>
     Private Const C_レジF As Integer = 29                         'レジ番号
 
     '-- 項目位置                                                    '---------------
@@ -165,10 +156,6 @@ Public Class mFrmMT0907
     Private Const C_担当者T As Integer = 22                         '担当者
     Private Const C_クラスT As Integer = 24                         'クラス
     Private Const C_委託T As Integer = 26                         '委託
-    ''' <summary>
-    ''' Also the highest plain closing day, 28, in FrmMT0907_Shown; later days of the month default
-    ''' to 99.
-    ''' </summary>
     Private Const C_レポートT As Integer = 28                         '対象締日
     Private Const C_レジT As Integer = 30                         'レジ番号
 
@@ -339,7 +326,7 @@ Public Class mFrmMT0907
         gintIni端末 = gobjCommDB.Xml初期設定.Xml端末         'システム端末
         gstrIni端末名称 = gobjCommDB.Xml初期設定.Xml端末名称
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者              'システム担当者
-        gintInt複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
+        gintIni複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル          'システムオラクル
         gstrIniCSV_READ_PATH = gobjCommDB.Xml初期設定.XmlCSV_READ_PATH
         gstrIniCSV_READ_PATHLast = gobjCommDB.Xml初期設定.XmlCSV_READ_PATHLast
@@ -396,7 +383,7 @@ Public Class mFrmMT0907
         intDD = CInt(Format(Now, "dd"))    '本日
         ' Days 29 to 31 become 99 (month end) because only 1 to 28 are accepted as a closing day.
         ' On the 30th the field opens at 99; on the 15th it opens at 15.
-        If intDD > C_レポートT Then
+        If intDD > 28 Then
             intDD = 99
         End If
 
@@ -424,7 +411,7 @@ Public Class mFrmMT0907
             .CntFP.mcntFPcolFColor(C_F実行) = Color.Black
 
             '-- View
-            .CntFP.cntsubFP_Disp(C_F終了)
+            .CntFP.cntsubFP_Disp(1)
 
             ' F12 on the review form runs the carry through Frm売掛繰越_out.
             AddHandler .Frm売掛繰越_Out, AddressOf Frm売掛繰越_out
@@ -551,7 +538,7 @@ Public Class mFrmMT0907
             Next
 
             '-- View
-            .CntFP.cntsubFP_Disp(C_F終了)
+            .CntFP.cntsubFP_Disp(1)
 
             .mblnChk_Cancel = False
 
@@ -878,7 +865,7 @@ Public Class mFrmMT0907
 
     ''' <summary>
     ''' Reads fields 1 to 30, so a header line with fewer than 31 fields raises
-    ''' IndexOutOfRangeException. The constants used for 18 to 30 are plain indexes here.
+    ''' IndexOutOfRangeException.
     ''' </summary>
     Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
         Dim aryInt As Integer
@@ -902,19 +889,19 @@ Public Class mFrmMT0907
         gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm15 = strData(15)
         gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm16 = strData(16)
         gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm17 = strData(17)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm18 = strData(C_商品T)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm19 = strData(C_得意先F)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm20 = strData(C_得意先T)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm21 = strData(C_担当者F)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm22 = strData(C_担当者T)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm23 = strData(C_クラスF)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm24 = strData(C_クラスT)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm25 = strData(C_委託F)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm26 = strData(C_委託T)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm27 = strData(C_レポートF)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm28 = strData(C_レポートT)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm29 = strData(C_レジF)
-        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm30 = strData(C_レジT)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm18 = strData(18)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm19 = strData(19)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm20 = strData(20)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm21 = strData(21)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm22 = strData(22)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm23 = strData(23)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm24 = strData(24)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm25 = strData(25)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm26 = strData(26)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm27 = strData(27)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm28 = strData(28)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm29 = strData(29)
+        gudt帳票ヘッダー項目Data(aryInt).mstrHeaderNm30 = strData(30)
 
     End Sub
     ''' <summary>
@@ -942,19 +929,19 @@ Public Class mFrmMT0907
         gudtチェックボックス項目Data(aryInt).mblnchkNm3Flag = CBool(strData(15))
         gudtチェックボックス項目Data(aryInt).mintchkNm3_X = CInt(strData(16))
         gudtチェックボックス項目Data(aryInt).mintchkNm3_Y = CInt(strData(17))
-        gudtチェックボックス項目Data(aryInt).mstrchkNm3 = strData(C_商品T)
-        gudtチェックボックス項目Data(aryInt).mblnchkNm4Flag = CBool(strData(C_得意先F))
-        gudtチェックボックス項目Data(aryInt).mintchkNm4_X = CInt(strData(C_得意先T))
-        gudtチェックボックス項目Data(aryInt).mintchkNm4_Y = CInt(strData(C_担当者F))
-        gudtチェックボックス項目Data(aryInt).mstrchkNm4 = strData(C_担当者T)
-        gudtチェックボックス項目Data(aryInt).mblnchkNm5Flag = CBool(strData(C_クラスF))
-        gudtチェックボックス項目Data(aryInt).mintchkNm5_X = CInt(strData(C_クラスT))
-        gudtチェックボックス項目Data(aryInt).mintchkNm5_Y = CInt(strData(C_委託F))
-        gudtチェックボックス項目Data(aryInt).mstrchkNm5 = strData(C_委託T)
-        gudtチェックボックス項目Data(aryInt).mblnchkNm6Flag = CBool(strData(C_レポートF))
-        gudtチェックボックス項目Data(aryInt).mintchkNm6_X = CInt(strData(C_レポートT))
-        gudtチェックボックス項目Data(aryInt).mintchkNm6_Y = CInt(strData(C_レジF))
-        gudtチェックボックス項目Data(aryInt).mstrchkNm6 = strData(C_レジT)
+        gudtチェックボックス項目Data(aryInt).mstrchkNm3 = strData(18)
+        gudtチェックボックス項目Data(aryInt).mblnchkNm4Flag = CBool(strData(19))
+        gudtチェックボックス項目Data(aryInt).mintchkNm4_X = CInt(strData(20))
+        gudtチェックボックス項目Data(aryInt).mintchkNm4_Y = CInt(strData(21))
+        gudtチェックボックス項目Data(aryInt).mstrchkNm4 = strData(22)
+        gudtチェックボックス項目Data(aryInt).mblnchkNm5Flag = CBool(strData(23))
+        gudtチェックボックス項目Data(aryInt).mintchkNm5_X = CInt(strData(24))
+        gudtチェックボックス項目Data(aryInt).mintchkNm5_Y = CInt(strData(25))
+        gudtチェックボックス項目Data(aryInt).mstrchkNm5 = strData(26)
+        gudtチェックボックス項目Data(aryInt).mblnchkNm6Flag = CBool(strData(27))
+        gudtチェックボックス項目Data(aryInt).mintchkNm6_X = CInt(strData(28))
+        gudtチェックボックス項目Data(aryInt).mintchkNm6_Y = CInt(strData(29))
+        gudtチェックボックス項目Data(aryInt).mstrchkNm6 = strData(30)
 
     End Sub
 
@@ -983,19 +970,19 @@ Public Class mFrmMT0907
         gudtラジオボックス項目Data(aryInt).mblnchkNm3Flag = CBool(strData(15))
         gudtラジオボックス項目Data(aryInt).mintchkNm3_X = CInt(strData(16))
         gudtラジオボックス項目Data(aryInt).mintchkNm3_Y = CInt(strData(17))
-        gudtラジオボックス項目Data(aryInt).mstrchkNm3 = strData(C_商品T)
-        gudtラジオボックス項目Data(aryInt).mblnchkNm4Flag = CBool(strData(C_得意先F))
-        gudtラジオボックス項目Data(aryInt).mintchkNm4_X = CInt(strData(C_得意先T))
-        gudtラジオボックス項目Data(aryInt).mintchkNm4_Y = CInt(strData(C_担当者F))
-        gudtラジオボックス項目Data(aryInt).mstrchkNm4 = strData(C_担当者T)
-        gudtラジオボックス項目Data(aryInt).mblnchkNm5Flag = CBool(strData(C_クラスF))
-        gudtラジオボックス項目Data(aryInt).mintchkNm5_X = CInt(strData(C_クラスT))
-        gudtラジオボックス項目Data(aryInt).mintchkNm5_Y = CInt(strData(C_委託F))
-        gudtラジオボックス項目Data(aryInt).mstrchkNm5 = strData(C_委託T)
-        gudtラジオボックス項目Data(aryInt).mblnchkNm6Flag = CBool(strData(C_レポートF))
-        gudtラジオボックス項目Data(aryInt).mintchkNm6_X = CInt(strData(C_レポートT))
-        gudtラジオボックス項目Data(aryInt).mintchkNm6_Y = CInt(strData(C_レジF))
-        gudtラジオボックス項目Data(aryInt).mstrchkNm6 = strData(C_レジT)
+        gudtラジオボックス項目Data(aryInt).mstrchkNm3 = strData(18)
+        gudtラジオボックス項目Data(aryInt).mblnchkNm4Flag = CBool(strData(19))
+        gudtラジオボックス項目Data(aryInt).mintchkNm4_X = CInt(strData(20))
+        gudtラジオボックス項目Data(aryInt).mintchkNm4_Y = CInt(strData(21))
+        gudtラジオボックス項目Data(aryInt).mstrchkNm4 = strData(22)
+        gudtラジオボックス項目Data(aryInt).mblnchkNm5Flag = CBool(strData(23))
+        gudtラジオボックス項目Data(aryInt).mintchkNm5_X = CInt(strData(24))
+        gudtラジオボックス項目Data(aryInt).mintchkNm5_Y = CInt(strData(25))
+        gudtラジオボックス項目Data(aryInt).mstrchkNm5 = strData(26)
+        gudtラジオボックス項目Data(aryInt).mblnchkNm6Flag = CBool(strData(27))
+        gudtラジオボックス項目Data(aryInt).mintchkNm6_X = CInt(strData(28))
+        gudtラジオボックス項目Data(aryInt).mintchkNm6_Y = CInt(strData(29))
+        gudtラジオボックス項目Data(aryInt).mstrchkNm6 = strData(30)
     End Sub
 
     ''' <summary>
@@ -1025,8 +1012,8 @@ Public Class mFrmMT0907
         gudt項目Data(aryInt).mintNnsMaxByte = CInt(strData(15))
         gudt項目Data(aryInt).mintCopyFlag = CInt(strData(16))
         gudt項目Data(aryInt).mstrMemo1 = strData(17)
-        ' Field 18 (C_商品T) is the Meno2 column.
-        gudt項目Data(aryInt).mstrMemo2 = strData(C_商品T)
+        ' Field 18 is the Meno2 column.
+        gudt項目Data(aryInt).mstrMemo2 = strData(18)
 
     End Sub
 
@@ -1035,20 +1022,20 @@ Public Class mFrmMT0907
 
     ''' <summary>
     ''' Write status from pfcCSV_Write_Main: 0 writes, 1 means no operator, 2 means the path is
-    ''' missing, anything else is a failure. Messages are looked up by the position constants'
-    ''' values: 26 before writing, 27 after success, and 21, 22 and 20 for the error cases.
+    ''' missing, anything else is a failure. Messages: 26 before writing, 27 after success, and 21,
+    ''' 22 and 20 for the error cases.
     ''' </summary>
     Private Sub subＣＳＶ書出処理()
-        Dim lngRTN As String
+        Dim strRTN As String
         Dim intRTN As Integer
 
         With gobjCommDB
-            If .FncGET_MSG(C_委託T, C_委託T) = True Then
+            If .FncGET_MSG(26, 26) = True Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
             End If
 
         End With
-        gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+        gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
 
         gobjCommDB.mstrCSV_Write_Title = Replace(gHeaderTitle, "　", "") & "ＣＳＶ書出し"
 
@@ -1065,7 +1052,7 @@ Public Class mFrmMT0907
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        lngRTN = gobjCommDB.mstrCSV_Write_File_Name
+        strRTN = gobjCommDB.mstrCSV_Write_File_Name
         intRTN = gobjCommDB.mintCSV_Write_Status
         '------------------------------------------------------
         '   Main処理
@@ -1078,12 +1065,12 @@ Public Class mFrmMT0907
 
                 If fncCSV_Write_Item() Then
                     With gobjCommDB
-                        If .FncGET_MSG(C_レポートF, C_レポートF) = True Then
+                        If .FncGET_MSG(27, 27) = True Then
                             gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                         End If
 
                     End With
-                    gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+                    gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
 
                     ' The last folder is remembered only after the items were written, and
                     ' FormClosed saves it.
@@ -1097,28 +1084,28 @@ Public Class mFrmMT0907
 
             '■■■ 担当者が設定されていません。■■■
             With gobjCommDB
-                If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                If .FncGET_MSG(21, 21) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
 
                 End If
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
             End With
 
         ElseIf intRTN = 2 Then
 
             '■■■ パス名が存在しません■■■
             With gobjCommDB
-                If .FncGET_MSG(C_担当者T, C_担当者T) = True Then
+                If .FncGET_MSG(22, 22) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
             End With
         Else
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
             End With
         End If
 
@@ -1145,7 +1132,7 @@ Public Class mFrmMT0907
                     Exit Function
                 End If
             Else
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     MsgBox(.mstrMsg_1)
                 End If
                 fncCSV_Write_Head = False
@@ -1164,7 +1151,7 @@ Public Class mFrmMT0907
             If .pfcCSV_Write_Item(gstrPGMID, True, strBUMON_Write) = True Then
                 fncCSV_Write_Title = True
             Else
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     MsgBox(.mstrMsg_1)
                 End If
                 fncCSV_Write_Title = False
@@ -1244,7 +1231,7 @@ Public Class mFrmMT0907
         Dim strKey(0) As Object
         Dim rowFind As DataRow
 
-        strKey(0) = CLng(lngKyaku)
+        strKey(0) = lngKyaku
 
         rowFind = gdtbMain.Rows.Find(strKey)
         If rowFind Is Nothing Then '集計項目が見つからないとき
@@ -1304,7 +1291,7 @@ Public Class mFrmMT0907
         Dim strKey(0) As Object
         Dim rowFind As DataRow
 
-        strKey(0) = CLng(lngKyaku)
+        strKey(0) = lngKyaku
 
         rowFind = gdtbMain.Rows.Find(strKey)
         If rowFind Is Nothing Then '集計項目が見つからないとき
@@ -1364,7 +1351,7 @@ Public Class mFrmMT0907
         Dim strKey(0) As Object
         Dim rowFind As DataRow
 
-        strKey(0) = CLng(lngkyaku)
+        strKey(0) = lngkyaku
 
         rowFind = gdtbMain.Rows.Find(strKey)
         If rowFind Is Nothing Then '集計項目が見つからないとき
@@ -1447,7 +1434,7 @@ Public Class mFrmMT0907
                         gFrmMT0907_設定 = New FrmMT0907_設定
                         gFrmMT0907_設定.ShowDialog()
                         gFrmMT0907_設定 = Nothing
-                        .CntFP.cntsubFP_Disp(C_F終了) 'View
+                        .CntFP.cntsubFP_Disp(1) 'View
                         '--------------------------------------------
 
                     Case C_F終了        '終　了
@@ -1478,7 +1465,7 @@ Public Class mFrmMT0907
                                     End If
 
                                 End With
-                                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+                                gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
                             End If
                         End If
 
@@ -1521,7 +1508,7 @@ Public Class mFrmMT0907
                         intRTN = CInt(.txtレポートFrom.Text)
 
                         ' And binds tighter than Or, so this accepts 1 to 28, or exactly 99.
-                        If intRTN > 0 And intRTN < C_レジF Or intRTN = 99 Then
+                        If intRTN > 0 And intRTN < 29 Or intRTN = 99 Then
                             Call subTxT日付From_Set(intRTN)
 
                         Else
@@ -1769,7 +1756,7 @@ Public Class mFrmMT0907
                             End If
 
                         End With
-                        gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+                        gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
                     Else
                         '対象得意先の抽出
                         Call sub対象得意先条件取得(lngCOUNT_User)
@@ -1805,7 +1792,7 @@ Public Class mFrmMT0907
                 End If
 
             End With
-            gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+            gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
             .CntFP.mcntFPintPbar(0) = intMax
             .CntFP.mcntFPintPbar(1) = 0
             .CntFP.cntsubFP_Disp(6)
@@ -1854,7 +1841,7 @@ Public Class mFrmMT0907
         mdecRec_Cnt = gKYAKU_Max
 
         gFrmプリント範囲.CntFP.mcntFPstrMsg = ""
-        gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+        gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
         gFrmプリント範囲.CntFP.Refresh()
     End Sub
     '******************************************************************************
@@ -1943,7 +1930,7 @@ Public Class mFrmMT0907
                 .CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
             End If
 
-            .CntFP.cntsubFP_Disp(C_F印刷)
+            .CntFP.cntsubFP_Disp(5)
 
             ' The maximum equals the number of customers, for example gKYAKU_Max 4 gives 5.
             .CntFP.mcntFPintPbar(0) = gKYAKU_Max + 1                '最大数を設定する
@@ -1993,7 +1980,7 @@ Public Class mFrmMT0907
                 gobjURTZ.mtrnOracle.Dispose()
             End Try
             .CntFP.mcntFPstrMsg = ""
-            .CntFP.cntsubFP_Disp(C_F印刷)
+            .CntFP.cntsubFP_Disp(5)
             .CntFP.mcntFPintPbar(0) = 0
             .CntFP.cntsubFP_Disp(6)
 
@@ -2138,7 +2125,7 @@ Public Class mFrmMT0907
         Dim strKey(0) As Object
 
         Fnc自店繰越 = True
-        strKey(0) = CLng(lngKYAKU)
+        strKey(0) = lngKYAKU
 
         rowFind = gdtbMain.Rows.Find(strKey)
         ' A customer missing from gdtbMain writes nothing and counts as success.
@@ -2252,8 +2239,7 @@ Public Class mFrmMT0907
     '*　PDFFILE出力                                            　2005//
     Private Function subPDFFile_Out() As Integer
         ' Status from pfcCSV_Write_Main: 0 saved, 1 no operator, 2 cancelled, anything else
-        ' failed; the status is returned to the caller. Messages 29, 21, 23 and 20 come from the
-        ' position constants' values.
+        ' failed; the status is returned to the caller, with message 29, 21, 23 or 20.
         Dim intRet As Integer
         Dim strRET As String
 
@@ -2275,40 +2261,40 @@ Public Class mFrmMT0907
         If intRet = 0 Then
             '■■■保存できました。■■■
             With gobjCommDB
-                If .FncGET_MSG(C_レジF, C_レジF) = True Then
+                If .FncGET_MSG(29, 29) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
 
             End With
-            gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+            gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
 
         ElseIf intRet = 1 Then
             '■■■ 担当者が設定されていません。 ■■■
             With gobjCommDB
-                If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                If .FncGET_MSG(21, 21) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
 
                 End If
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
             End With
 
         ElseIf intRet = 2 Then
             '■■■ファイル指定を中止されました■■■
             With gobjCommDB
-                If .FncGET_MSG(C_クラスF, C_クラスF) = True Then
+                If .FncGET_MSG(23, 23) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
 
                 End If
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
             End With
         Else
             '■■■'保存できませんでした。■■
             With gobjCommDB
-                If .FncGET_MSG(C_得意先T, C_得意先T) = True Then
+                If .FncGET_MSG(20, 20) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
 
                 End If
-                gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷) 'MSG Display
+                gFrmプリント範囲.CntFP.cntsubFP_Disp(5) 'MSG Display
             End With
         End If
         Return intRet
@@ -2342,7 +2328,7 @@ Public Class mFrmMT0907
             If gobjCommDB.FncGET_MSG(37, 37) = True Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = gobjCommDB.mstrMsg_1
             End If
-            gFrmプリント範囲.CntFP.cntsubFP_Disp(C_F印刷)
+            gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
 
             .CntFP.mcntFPintPbar(0) = gKYAKU_Max + 1
             .CntFP.mcntFPintPbar(1) = 0
